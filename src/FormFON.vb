@@ -149,7 +149,7 @@ Public Class FormFON
         ' by tid, benid and the session id inside each request.
         Dim binding As New BasicHttpsBinding
 
-        Dim endpoint As New EndpointAddress("https://finanzonline.bmf.gv.at:443/fonws/ws/session")
+        Dim endpoint As New EndpointAddress(ServiceAddress("https://finanzonline.bmf.gv.at:443/fonws/ws/session"))
 
         ' The client is returned unopened; each caller opens and closes it.
         Dim client As New sessionService.sessionServicePortClient(binding, endpoint)
@@ -160,12 +160,21 @@ Public Class FormFON
     Function GetRKClient() As regKasseService.rkdbServicePortClient
 
         Dim binding As New BasicHttpsBinding
-        Dim endpoint As New EndpointAddress("https://finanzonline.bmf.gv.at:443/fonws/ws/rkdb")
+        Dim endpoint As New EndpointAddress(ServiceAddress("https://finanzonline.bmf.gv.at:443/fonws/ws/rkdb"))
 
 
         Dim client As New regKasseService.rkdbServicePortClient(binding, endpoint)
 
         Return client
+    End Function
+
+    ''' <summary>
+    ''' Where the setting FinanzOnline_BaseAddress is set, it takes the place of the address's
+    ''' scheme, host and port.
+    ''' </summary>
+    Function ServiceAddress(address As String) As String
+        Dim baseAddress As String = settigns.Read("FinanzOnline_BaseAddress")
+        Return If(baseAddress = "", address, baseAddress & New Uri(address).AbsolutePath)
     End Function
 
     Private Sub btnLogin_Click(sender As Object, e As EventArgs) Handles btnLogin.Click

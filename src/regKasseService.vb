@@ -4,10 +4,10 @@
 ''' </summary>
 Namespace regKasseService
 
-    <ServiceContract([Namespace]:=rkdbServicePortClient.Namespace), XmlSerializerFormat>
+    <ServiceContract([Namespace]:=rkdbServicePortClient.Namespace)>
     Public Interface rkdbServicePort
 
-        <OperationContract(Action:="rkdb", ReplyAction:="*")>
+        <OperationContract(Action:="rkdb", ReplyAction:="*"), XmlSerializerFormat>
         Function rkdb(request As rkdbRequestMessage) As rkdbResponseMessage
 
     End Interface

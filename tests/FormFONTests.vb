@@ -1,7 +1,8 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' Opens FormFON as the host does, against the MariaDB of stubs/mariadb.sh.
+''' Opens FormFON as the host does, against the MariaDB of stubs/mariadb.sh, and presses its buttons
+''' against the FinanzOnline stand-in.
 ''' </summary>
 Public Class FormFONTests
     Implements IDisposable
@@ -9,7 +10,10 @@ Public Class FormFONTests
     Private ReadOnly Settings As New ClassSettings
     Private ReadOnly Forms As New List(Of Form)
 
+    Private Shared ReadOnly Server As New FinanzOnlineServer(0, "TID123", "BEN456", "geheim", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../stubs/localhost.pfx"))
+
     Sub New()
+        Settings.Write("FinanzOnline_BaseAddress", "https://localhost:" & Server.Port)
         Settings.Write("intrasell_daten_2_ConnectionString", "Server=127.0.0.1;Port=33061;User ID=root;Database=intrasell_daten_2")
         SetVar("REG_KASSE_IDENTIFIKATION", "KASSE01")
         SetVar("REG_KASSE_AES", "q1n3Xo9rXW0ZmC1Yk6TjJ8y2c2ZlU3cCeMKA0Y2UjZQ=")
@@ -37,6 +41,22 @@ Public Class FormFONTests
         Forms.Add(form)
         form.Show()
         Return form
+    End Function
+
+    Function LogIn(pin As String) As FormFON
+        Dim form = Open()
+        Box(form, "txtTeilnehmerID").Text = "TID123"
+        Box(form, "txtBenutzerID").Text = "BEN456"
+        Box(form, "txtPIN").Text = pin
+        Assert.Null(Click(form, "btnLogin"))
+        Return form
+    End Function
+
+    ''' <summary>
+    ''' Presses the button and returns the text of the message box that it shows.
+    ''' </summary>
+    Shared Function Click(form As Form, button As String) As String
+        Return MessageOf(Sub() CType(Box(form, button), Button).PerformClick())
     End Function
 
     Shared Function Box(form As Form, name As String) As Control
@@ -90,6 +110,65 @@ Public Class FormFONTests
     Sub OpenWithoutAStartReceiptLeavesItsBoxAsItWas()
         SetVar("REG_KASSE_STARTBELEG_MASCHINENLESBARENCODE_PAR10", Nothing)
         Assert.Equal("", Box(Open(), "TextBoxBelegpruefung").Text)
+    End Sub
+
+    <Fact>
+    Sub AnmeldenShowsTheSessionEnablesTheRegistrationsAndKeepsTheLoginDetails()
+        Dim form = LogIn("geheim")
+        Assert.True(Server.Sessions.ContainsKey(Box(form, "txtSessionID").Text))
+        Assert.All(RegistrationButtons, Sub(b) Assert.True(Box(form, b).Enabled))
+        Assert.Equal("TID123/BEN456/geheim", Settings.Read("TeilnehmerIdentifaktion") & "/" & Settings.Read("BenutzerIdentifaktion") & "/" & Settings.Read("PIN"))
+        Dim again = Open()
+        Assert.Equal({"TID123", "BEN456", "geheim"}, {"txtTeilnehmerID", "txtBenutzerID", "txtPIN"}.Select(Function(b) Box(again, b).Text))
+    End Sub
+
+    Private Shared ReadOnly RegistrationButtons As String() = {"btnRegSE", "btnRegKA", "btnRegSTBEL", "btnRegMOBEL"}
+
+    <Fact>
+    Sub AnmeldenWithAWrongPinShowsTheResponse()
+        Assert.Equal("Fehler beim Login. Response=-4", Box(LogIn("falsch"), "txtSessionID").Text)
+    End Sub
+
+    <Fact>
+    Sub AbmeldenEndsTheSession()
+        Dim form = LogIn("geheim")
+        Dim session = Box(form, "txtSessionID").Text
+        Assert.Equal("OK", Click(form, "btnLogout"))
+        Assert.Equal("", Box(form, "txtSessionID").Text)
+        Assert.All(RegistrationButtons, Sub(b) Assert.False(Box(form, b).Enabled))
+        Assert.False(Server.Sessions.ContainsKey(session))
+    End Sub
+
+    <Fact>
+    Sub RegistriereSignatureinheitSendsTheCertificateSerial()
+        Dim form = LogIn("geheim")
+        Assert.StartsWith("OK", Click(form, "btnRegSE"))
+        Assert.Equal("75bcd15", Server.SignatureUnits.Last())
+    End Sub
+
+    <Fact>
+    Sub RegistriereKasseSendsTheKasseIdAndKey()
+        Server.Kassen.Clear()
+        Dim form = LogIn("geheim")
+        Assert.StartsWith("OK", Click(form, "btnRegKA"))
+        Assert.Equal("q1n3Xo9rXW0ZmC1Yk6TjJ8y2c2ZlU3cCeMKA0Y2UjZQ=", Server.Kassen("KASSE01"))
+    End Sub
+
+    <Theory>
+    <InlineData("btnRegSTBEL", "_R1-AT1_KASSE01_1_")>
+    <InlineData("btnRegMOBEL", "_R1-AT1_KASSE01_31_")>
+    Sub RegistriereStartbelegAndMonatsbelegSendTheirReceiptCode(button As String, code As String)
+        Dim form = LogIn("geheim")
+        Assert.StartsWith("OK", Click(form, button))
+        Assert.StartsWith(code, Server.Receipts.Last())
+        Assert.Equal(Box(form, "TextBoxBelegpruefung").Text, Server.Receipts.Last())
+    End Sub
+
+    <Fact>
+    Sub ARegistrationInASessionTheServiceDoesNotKnowShowsTheFault()
+        Dim form = LogIn("geheim")
+        Server.Sessions.Clear()
+        Assert.Equal("FEHLER Die Session ist ungültig oder abgelaufen.", Click(form, "btnRegKA"))
     End Sub
 
 End Class
