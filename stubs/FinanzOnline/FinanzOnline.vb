@@ -108,6 +108,7 @@ Public Class FinanzOnlineServer
     Private Function Handle(action As String, request As XElement) As XElement
         Dim field = Function(name As String) CStr(request.Element(request.Name.Namespace + name))
         Dim user = field("tid") & "/" & field("benid")
+        Dim live = Function() Sessions.ContainsKey(field("id")) AndAlso Sessions(field("id")) = user
         Console.WriteLine(action & " " & request.Name.LocalName & " from " & user)
         Select Case action & " " & request.Name.ToString()
             Case "login {https://finanzonline.bmf.gv.at/fon/ws/session}loginRequest"
@@ -119,10 +120,10 @@ Public Class FinanzOnlineServer
                 Console.WriteLine("  session " & id)
                 Return <loginResponse xmlns="https://finanzonline.bmf.gv.at/fon/ws/session"><id><%= id %></id><rc>0</rc><msg/></loginResponse>
             Case "logout {https://finanzonline.bmf.gv.at/fon/ws/session}logoutRequest"
-                Dim ended = Sessions.ContainsKey(field("id")) AndAlso Sessions(field("id")) = user AndAlso Sessions.Remove(field("id"))
+                Dim ended = live() AndAlso Sessions.Remove(field("id"))
                 Return <logoutResponse xmlns="https://finanzonline.bmf.gv.at/fon/ws/session"><rc><%= If(ended, 0, -1) %></rc><msg><%= If(ended, "", "Die Session ist ungültig.") %></msg></logoutResponse>
             Case "rkdb {https://finanzonline.bmf.gv.at/rkdb}rkdbRequest"
-                If Not Sessions.ContainsKey(field("id")) OrElse Sessions(field("id")) <> user Then
+                If Not live() Then
                     Throw New InvalidOperationException("Die Session ist ungültig oder abgelaufen.")
                 End If
                 Dim package = request.Element(Rkdb + "rkdb")
