@@ -178,6 +178,7 @@ Public Class FormFON
     End Function
 
     Private Sub btnLogin_Click(sender As Object, e As EventArgs) Handles btnLogin.Click
+        Dim client As sessionService.sessionServicePortClient = Nothing
         Try
 
             IntraSell_DLL.ModuleLog.WriteLog("Login in Finanzonline ...")
@@ -187,7 +188,7 @@ Public Class FormFON
             Bind()
             SaveSettings()
 
-            Dim client = GetSessionClient()
+            client = GetSessionClient()
             client.Open()
 
             Dim request = CreateLoginRequest()
@@ -207,7 +208,8 @@ Public Class FormFON
 
                 Me.SessionID = newSessionID
             Else
-                Me.SessionID = "Fehler beim Login. Response=" & response
+                Me.SessionID = ""
+                MsgBox("Fehler beim Login. Response=" & response)
             End If
 
             client.Close()
@@ -219,6 +221,7 @@ Public Class FormFON
             IntraSell_DLL.ModuleLog.WriteLog("Login. Message: " & message)
 
         Catch ex As Exception
+            If client IsNot Nothing Then client.Abort()
             IntraSell_DLL.ModuleLog.WriteLog("Fehler beim Login, Ursache: " & ex.Message)
             MsgBox("FEHLER " & ex.Message)
         End Try
@@ -229,11 +232,12 @@ Public Class FormFON
 
     Private Sub btnLogout_Click(sender As Object, e As EventArgs) Handles btnLogout.Click
 
+        Dim client As sessionService.sessionServicePortClient = Nothing
         Try
             IntraSell_DLL.ModuleLog.WriteLog("Logoff in Finanzonline ...")
 
             Bind()
-            Dim client = GetSessionClient()
+            client = GetSessionClient()
             client.Open()
 
             Dim message As String = ""
@@ -246,6 +250,7 @@ Public Class FormFON
             MsgBox("OK")
             IntraSell_DLL.ModuleLog.WriteLog("Logoff DONE.")
         Catch ex As Exception
+            If client IsNot Nothing Then client.Abort()
             IntraSell_DLL.ModuleLog.WriteLog("Fehler beim Logout, Ursache: " & ex.Message)
             MsgBox("FEHLER " & ex.Message)
         End Try
@@ -253,6 +258,7 @@ Public Class FormFON
     End Sub
 
     Private Sub btnRegSE_Click(sender As Object, e As EventArgs) Handles btnRegSE.Click
+        Dim client As regKasseService.rkdbServicePortClient = Nothing
         Try
             IntraSell_DLL.ModuleLog.WriteLog("Registriere Signatur Einheit ... ")
             Bind()
@@ -263,7 +269,7 @@ Public Class FormFON
 
             Me.Zertifikat_SerienNummer_HEX = txtZertifikatHEX.Text
 
-            Dim client = GetRKClient()
+            client = GetRKClient()
             client.Open()
 
             Dim response As rkdbResponse
@@ -273,6 +279,7 @@ Public Class FormFON
             MsgBox("OK " & response.ToString())
             IntraSell_DLL.ModuleLog.WriteLog("Registriere Signatur Einheit Done.")
         Catch ex As Exception
+            If client IsNot Nothing Then client.Abort()
             IntraSell_DLL.ModuleLog.WriteLog("Fehler beim Registrieren, Ursache: " & ex.Message)
             MsgBox("FEHLER " & ex.Message)
         End Try
@@ -281,6 +288,7 @@ Public Class FormFON
     End Sub
 
     Private Sub btnRegKA_Click(sender As Object, e As EventArgs) Handles btnRegKA.Click
+        Dim client As regKasseService.rkdbServicePortClient = Nothing
         Try
             IntraSell_DLL.ModuleLog.WriteLog("Registriere Kassa ...")
             Bind()
@@ -294,7 +302,7 @@ Public Class FormFON
             ' is built.
             Me.KassaId = TextBoxKassaId.Text
 
-            Dim client = GetRKClient()
+            client = GetRKClient()
             client.Open()
 
             Dim response = client.rkdb(RegistrierungKasseRequest(KassaId))
@@ -304,6 +312,7 @@ Public Class FormFON
             IntraSell_DLL.ModuleLog.WriteLog("Registriere Kassa Done.")
 
         Catch ex As Exception
+            If client IsNot Nothing Then client.Abort()
             IntraSell_DLL.ModuleLog.WriteLog("Fehler beim Registrieren, Ursache: " & ex.Message)
             MsgBox("FEHLER " & ex.Message)
         End Try
@@ -316,6 +325,7 @@ Public Class FormFON
     ''' </summary>
     Private Sub btnRegSTBEL_Click(sender As Object, e As EventArgs) Handles btnRegSTBEL.Click
 
+        Dim client As regKasseService.rkdbServicePortClient = Nothing
         Try
             IntraSell_DLL.ModuleLog.WriteLog("Registriere Startbeleg ...")
             ' The text box is refilled from the database value every time, so a manual edit to it
@@ -327,7 +337,7 @@ Public Class FormFON
             Dim maschinenlesbarenCode As String = TextBoxBelegpruefung.Text
             Dim response As rkdbResponse
 
-            Dim client = GetRKClient()
+            client = GetRKClient()
             client.Open()
 
             response = client.rkdb(BelegpruefungRequest(maschinenlesbarenCode))
@@ -336,6 +346,7 @@ Public Class FormFON
             MsgBox("OK - Response: " & response.ToString)
             IntraSell_DLL.ModuleLog.WriteLog("Registriere Startbeleg Done.")
         Catch ex As Exception
+            If client IsNot Nothing Then client.Abort()
             IntraSell_DLL.ModuleLog.WriteLog("Fehler beim Belegpruefung, Ursache: " & ex.Message)
             MsgBox("FEHLER " & ex.Message)
         End Try
@@ -345,6 +356,7 @@ Public Class FormFON
 
     Private Sub btnRegMOBEL_Click(sender As Object, e As EventArgs) Handles btnRegMOBEL.Click
 
+        Dim client As regKasseService.rkdbServicePortClient = Nothing
         Try
             IntraSell_DLL.ModuleLog.WriteLog("Registriere Startbeleg ...")
             ' This does the same as the start receipt handler, but uses the monthly receipt's
@@ -356,7 +368,7 @@ Public Class FormFON
             Dim maschinenlesbarenCode As String = TextBoxBelegpruefung.Text
             Dim response As rkdbResponse
 
-            Dim client = GetRKClient()
+            client = GetRKClient()
             client.Open()
 
             response = client.rkdb(BelegpruefungRequest(maschinenlesbarenCode))
@@ -365,6 +377,7 @@ Public Class FormFON
             MsgBox("OK - Response: " & response.ToString)
             IntraSell_DLL.ModuleLog.WriteLog("Registriere Startbeleg Done.")
         Catch ex As Exception
+            If client IsNot Nothing Then client.Abort()
             IntraSell_DLL.ModuleLog.WriteLog("Fehler beim Belegpruefung, Ursache: " & ex.Message)
             MsgBox("FEHLER " & ex.Message)
         End Try

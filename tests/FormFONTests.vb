@@ -43,12 +43,12 @@ Public Class FormFONTests
         Return form
     End Function
 
-    Function LogIn(pin As String) As FormFON
+    Function LogIn(pin As String, Optional message As String = Nothing) As FormFON
         Dim form = Open()
         Box(form, "txtTeilnehmerID").Text = "TID123"
         Box(form, "txtBenutzerID").Text = "BEN456"
         Box(form, "txtPIN").Text = pin
-        Assert.Null(Click(form, "btnLogin"))
+        Assert.Equal(message, Click(form, "btnLogin"))
         Return form
     End Function
 
@@ -126,7 +126,7 @@ Public Class FormFONTests
 
     <Fact>
     Sub AnmeldenWithAWrongPinShowsTheResponse()
-        Assert.Equal("Fehler beim Login. Response=-4", Box(LogIn("falsch"), "txtSessionID").Text)
+        Assert.Equal("", Box(LogIn("falsch", "Fehler beim Login. Response=-4"), "txtSessionID").Text)
     End Sub
 
     <Fact>
