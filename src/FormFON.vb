@@ -32,7 +32,7 @@ Public Class FormFON
     ''' This holds the local store for login details, certificate serial, PIN and AES, which are
     ''' read at load and written before each service call.
     ''' </summary>
-    Dim settigns As New ClassSettings
+    Dim settings As New ClassSettings
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
@@ -55,12 +55,12 @@ Public Class FormFON
     ''' </summary>
     Sub LoadSettings()
         Try
-            TeilnehmerIdentifaktion = settigns.Read("TeilnehmerIdentifaktion")
-            BenutzerIdentifaktion = settigns.Read("BenutzerIdentifaktion")
+            TeilnehmerIdentifaktion = settings.Read("TeilnehmerIdentifaktion")
+            BenutzerIdentifaktion = settings.Read("BenutzerIdentifaktion")
 
-            Zertifikat_SerienNummer_HEX = settigns.Read("Zertifikat_SerienNummer_HEX")
-            PIN = settigns.Read("PIN")
-            AES = settigns.Read("AES")
+            Zertifikat_SerienNummer_HEX = settings.Read("Zertifikat_SerienNummer_HEX")
+            PIN = settings.Read("PIN")
+            AES = settings.Read("AES")
 
             txtTeilnehmerID.Text = TeilnehmerIdentifaktion
             txtBenutzerID.Text = BenutzerIdentifaktion
@@ -81,8 +81,6 @@ Public Class FormFON
     Public Sub LoadDataFromKassa()
 
         Try
-            Dim settings As New ClassSettings
-
             ' The connection string is only set while the connection is not open. An open
             ' connection keeps its current string.
             If FunctionsDB.CurrentDB.State <> ConnectionState.Open Then
@@ -112,12 +110,12 @@ Public Class FormFON
     ''' </summary>
     Sub SaveSettings()
 
-        settigns.Write("TeilnehmerIdentifaktion", TeilnehmerIdentifaktion)
-        settigns.Write("BenutzerIdentifaktion", BenutzerIdentifaktion)
+        settings.Write("TeilnehmerIdentifaktion", TeilnehmerIdentifaktion)
+        settings.Write("BenutzerIdentifaktion", BenutzerIdentifaktion)
 
-        settigns.Write("Zertifikat_SerienNummer_HEX", Zertifikat_SerienNummer_HEX)
-        settigns.Write("PIN", PIN)
-        settigns.Write("AES", AES)
+        settings.Write("Zertifikat_SerienNummer_HEX", Zertifikat_SerienNummer_HEX)
+        settings.Write("PIN", PIN)
+        settings.Write("AES", AES)
     End Sub
 
     Sub Bind()
@@ -173,7 +171,7 @@ Public Class FormFON
     ''' scheme, host and port.
     ''' </summary>
     Function ServiceAddress(address As String) As String
-        Dim baseAddress As String = settigns.Read("FinanzOnline_BaseAddress")
+        Dim baseAddress As String = settings.Read("FinanzOnline_BaseAddress")
         Return If(baseAddress = "", address, baseAddress & New Uri(address).AbsolutePath)
     End Function
 
