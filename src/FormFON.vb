@@ -34,7 +34,7 @@ Public Class FormFON
     ''' </summary>
     Dim settings As New ClassSettings
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub FormFON_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         Try
             LoadSettings()
