@@ -271,7 +271,7 @@ Public Class FormFON
             client.Open()
 
             Dim response As rkdbResponse
-            response = client.rkdb(SignturEinheitRequest())
+            response = client.rkdb(SignaturEinheitRequest())
             client.Close()
 
             MsgBox("OK " & response.ToString())
@@ -398,7 +398,7 @@ Public Class FormFON
             }
     End Function
     'RegistrierungDES
-    Private Function SignturEinheitRequest() As rkdbRequest
+    Private Function SignaturEinheitRequest() As rkdbRequest
 
         Dim zertifikatssnr As New regKasseService.zertifikatsseriennummer With {
             .Value = Me.Zertifikat_SerienNummer_HEX,
@@ -475,7 +475,7 @@ Public Class FormFON
         'beleg: Maschinenlesbaren Code
         'kundeninfo: Kundeninformation
         'satznr: 1
-        Dim belegpruefung1 As New regKasseService.belegpruefung() With {
+        Dim belegpruefung As New regKasseService.belegpruefung() With {
            .beleg = maschinenlesbarenCode,
            .kundeninfo = "Talsavik IntraSell EasyKassa",
            .satznr = "1"
@@ -484,7 +484,7 @@ Public Class FormFON
         Dim rkdb As New regKasseService.rkdb() With {
           .paket_nr = "1",
           .ts_erstellung = Now,
-          .Items = New Object() {belegpruefung1}
+          .Items = New Object() {belegpruefung}
        }
 
         Dim request As New regKasseService.rkdbRequest() With {
