@@ -437,7 +437,7 @@ Public Class FormFON
         Return rkdbRequest
     End Function
     'RegistrierungKASSA
-    Private Function RegistrierungKasseRequest(kassenidentifikationsnummer As Object) As rkdbRequest
+    Private Function RegistrierungKasseRequest(kassenidentifikationsnummer As String) As rkdbRequest
 
         'a) Registrierung Kasse: registrierung_kasse(kassenidentifikationsnummer, benutzerschluessel, anmerkung, kundeninfo, satznr)
         'kassenidentifikationsnummer = KASSA ID (beliebiger eindeutiger, ALPHANUMERISCH sein soll), weil BMF verbietet Ziffer.
